@@ -1,0 +1,44 @@
+Imports Microsoft.Win32
+
+Public Class ConnectionHelper
+    Public Shared Function GetConnectionString() As String
+
+        Dim connStr As String = ""
+
+
+
+
+        Dim dataSource As String = ""
+        Dim initialCatalog As String = ""
+        Dim userId As String = ""
+        Dim password As String = ""
+
+
+        dataSource = "sqlserver.example\SQLINSTANCE"
+        initialCatalog = "BackofficeDb"
+        userId = "<db-user>"
+        password = "<db-password>"
+
+        'get connection string
+        connStr = String.Format("Data Source={0};Initial Catalog={1};User ID={2};Password={3};", dataSource, initialCatalog, userId, password)
+
+        Return connStr
+
+    End Function
+
+
+    Private Shared Function GetRegistryValue(keyPath As String, valueName As String) As String
+        Using key As RegistryKey = Registry.LocalMachine.OpenSubKey(keyPath)
+            If key IsNot Nothing Then
+                Dim value As Object = key.GetValue(valueName)
+
+                If value IsNot Nothing Then
+                    Return value.ToString()
+                End If
+            End If
+        End Using
+
+        ' Retorna uma string vazia se a chave ou o valor não forem encontrados
+        Return String.Empty
+    End Function
+End Class

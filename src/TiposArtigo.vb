@@ -1,0 +1,58 @@
+Imports System.ComponentModel.DataAnnotations
+Public Class TiposArtigo
+    Public Shared prefixo As String = "TiposArtigo"
+    Public Shared nomeShow As String = "Tipos de Artigo"
+
+
+    Public Property intId As Detalhes
+    Public Property stringNome As Detalhes
+    Public Property bitEliminado As Detalhes
+
+    Public Sub New()
+        Me.intId = New Detalhes()
+        intId.VisivelTabelaBackoffice = False
+        intId.IsEditavel = False
+        intId.ShowName = "ID"
+        intId.IsAdicionar = False
+        intId.IsRequired = False
+
+        Me.stringNome = New Detalhes()
+        stringNome.VisivelTabelaBackoffice = True
+        stringNome.IsEditavel = True
+        stringNome.ShowName = "Nome"
+        stringNome.IsAdicionar = True
+        stringNome.IsRequired = True
+
+
+        Me.bitEliminado = New Detalhes()
+        bitEliminado.VisivelTabelaBackoffice = False
+        bitEliminado.IsEditavel = False
+        bitEliminado.ShowName = "Eliminado"
+        bitEliminado.IsAdicionar = False
+        bitEliminado.IsRequired = False
+
+
+    End Sub
+
+
+    Public Class Detalhes
+        Public Property Value As Object
+        Public Property VisivelTabelaBackoffice As Boolean
+        Public Property IsEditavel As Boolean = True
+        Public Property ShowName As String
+        Public Property IsAdicionar As Boolean = True
+        Public Property IsRequired As Boolean = True
+        Public Property IsCombobox As Boolean = False
+        Public Property IsImagem As Boolean = False
+
+        Public Property ComboTable As String
+        Public Property ComboRowShow As String
+        Public Property ComboValue As DetalhesCombo
+    End Class
+
+    Public Class DetalhesCombo
+        Public Property Id As Integer
+        Public Property Value As Object
+    End Class
+
+End Class
