@@ -19,6 +19,12 @@ Public Class ConnectionHelper
         userId = "<db-user>"
         password = "<db-password>"
 
+        Dim chave As String = "SOFTWARE\BackofficeValdevioVending"
+        If GetRegistryValue(chave, "DataSource") <> "" Then dataSource = GetRegistryValue(chave, "DataSource")
+        If GetRegistryValue(chave, "InitialCatalog") <> "" Then initialCatalog = GetRegistryValue(chave, "InitialCatalog")
+        If GetRegistryValue(chave, "UserId") <> "" Then userId = GetRegistryValue(chave, "UserId")
+        If GetRegistryValue(chave, "Password") <> "" Then password = GetRegistryValue(chave, "Password")
+
         'get connection string
         connStr = String.Format("Data Source={0};Initial Catalog={1};User ID={2};Password={3};", dataSource, initialCatalog, userId, password)
 
