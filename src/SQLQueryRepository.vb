@@ -276,7 +276,7 @@ Public Class SQLQueryRepository
                     Dim columnValue As Object = columnValues(columnName)
 
                     If columnName.StartsWith("bit", StringComparison.OrdinalIgnoreCase) Then
-                        If CStr(columnValue).Contains("0") Then
+                        If CStr(columnValue).Contains(",") Then
                             columnValue = True
                         Else : columnValue = False
                         End If
