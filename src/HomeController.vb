@@ -22,4 +22,17 @@ Public Class HomeController
     Function Login() As ActionResult
         Return View()
     End Function
+
+    <HttpPost>
+    Function Login(model As LoginViewModel) As ActionResult
+        Dim funcionario = Repositories.GenericRepository.GetModelsFromTable(Of Funcionario)("tbl_Funcionarios", "WHERE bitEliminado = 0").FirstOrDefault(Function(f) String.Equals(CStr(f.stringUsername.Value), model.Username, StringComparison.OrdinalIgnoreCase) AndAlso CStr(f.stringPassword.Value) = model.Password)
+        If funcionario Is Nothing Then
+            ViewData("Message") = "Username ou password errados."
+            Return View(model)
+        End If
+        Session("intId") = funcionario.intId.Value
+        Session("Username") = funcionario.stringUsername.Value
+        Session("Password") = funcionario.stringPassword.Value
+        Return RedirectToAction("Index")
+    End Function
 End Class
