@@ -43,6 +43,14 @@ Public Class BaseDadosFixture
         Return contexto
     End Function
 
+    Public Shared Function Formulario(ParamArray pares As String()) As FormCollection
+        Dim f As New FormCollection()
+        For i = 0 To pares.Length - 1 Step 2
+            f.Add(pares(i), pares(i + 1))
+        Next
+        Return f
+    End Function
+
     Public Sub Dispose() Implements IDisposable.Dispose
         servidor.Kill()
         servidor.WaitForExit()

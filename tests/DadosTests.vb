@@ -4,14 +4,6 @@ Imports BackofficeValdevioVending.Repositories
 ' The data layer (GenericRepository, SQLQueryRepository) against the SQL Server stand-in.
 <Collection("BaseDados")>
 Public Class DadosTests
-    Private Shared Function Formulario(ParamArray pares As String()) As FormCollection
-        Dim f As New FormCollection()
-        For i = 0 To pares.Length - 1 Step 2
-            f.Add(pares(i), pares(i + 1))
-        Next
-        Return f
-    End Function
-
     <Fact>
     Public Sub LeModelosComONomeDoCombo()
         Dim admin = GenericRepository.GetModelsFromTable(Of Funcionario)("tbl_Funcionarios", "WHERE stringUsername = 'admin'").Single()
@@ -24,18 +16,18 @@ Public Class DadosTests
 
     <Fact>
     Public Sub AdicionaAlteraEEliminaLinhas()
-        Assert.True(GenericRepository.AddRow(Of Funcionario)(Formulario("Funcionarios.stringNomeCompleto", "Ana Lopes", "Funcionarios.intIdGrupo", "2", "Funcionarios.bitAtivo", "true,false", "Funcionarios.bitDiasAcessoDomingo", "false", "Funcionarios.stringUsername", "ana"), "tbl_Funcionarios"))
+        Assert.True(GenericRepository.AddRow(Of Funcionario)(BaseDadosFixture.Formulario("Funcionarios.stringNomeCompleto", "Ana Lopes", "Funcionarios.intIdGrupo", "2", "Funcionarios.bitAtivo", "true,false", "Funcionarios.bitDiasAcessoDomingo", "false", "Funcionarios.stringUsername", "ana"), "tbl_Funcionarios"))
         Dim ana = GenericRepository.GetModelsFromTable(Of Funcionario)("tbl_Funcionarios", "WHERE stringUsername = 'ana'").Single()
         Assert.Equal(True, ana.bitAtivo.Value)
         Assert.Equal(False, ana.bitDiasAcessoDomingo.Value)
         Assert.Equal(True, ana.bitPasswordReset.Value)
 
-        Assert.True(GenericRepository.UpdateRow(Of Funcionario)(Formulario("Funcionarios.intId", ana.intId.Value.ToString(), "Funcionarios.stringNomeCompleto", "Ana M. Lopes", "Funcionarios.bitAtivo", "false", "Funcionarios.bitDiasAcessoDomingo", "true,false"), "tbl_Funcionarios"))
+        Assert.True(GenericRepository.UpdateRow(Of Funcionario)(BaseDadosFixture.Formulario("Funcionarios.intId", ana.intId.Value.ToString(), "Funcionarios.stringNomeCompleto", "Ana M. Lopes", "Funcionarios.bitAtivo", "false", "Funcionarios.bitDiasAcessoDomingo", "true,false"), "tbl_Funcionarios"))
         ana = GenericRepository.GetModelsFromTable(Of Funcionario)("tbl_Funcionarios", "WHERE intId = " & ana.intId.Value).Single()
         Assert.Equal("Ana M. Lopes", ana.stringNomeCompleto.Value)
         Assert.Equal(False, ana.bitAtivo.Value)
         Assert.Equal(True, ana.bitDiasAcessoDomingo.Value)
-        Assert.False(GenericRepository.UpdateRow(Of Funcionario)(Formulario("Funcionarios.stringNomeCompleto", "sem id"), "tbl_Funcionarios"))
+        Assert.False(GenericRepository.UpdateRow(Of Funcionario)(BaseDadosFixture.Formulario("Funcionarios.stringNomeCompleto", "sem id"), "tbl_Funcionarios"))
 
         SQLQueryRepository.deleteRow("tbl_Funcionarios", "intId", ana.intId.Value)
         Assert.Empty(GenericRepository.GetModelsFromTable(Of Funcionario)("tbl_Funcionarios", "WHERE bitEliminado = 0 AND stringUsername = 'ana'"))
