@@ -25,7 +25,7 @@ Public Class HomeController
 
     <HttpPost>
     Function Login(model As LoginViewModel) As ActionResult
-        Dim funcionario = Repositories.GenericRepository.GetModelsFromTable(Of Funcionario)("tbl_Funcionarios", "WHERE bitEliminado = 0").FirstOrDefault(Function(f) String.Equals(CStr(f.stringUsername.Value), model.Username, StringComparison.OrdinalIgnoreCase) AndAlso CStr(f.stringPassword.Value) = model.Password)
+        Dim funcionario = Repositories.GenericRepository.GetModelsFromTable(Of Funcionario)("tbl_Funcionarios", "WHERE bitEliminado = 0").FirstOrDefault(Function(f) String.Equals(Convert.ToString(f.stringUsername.Value), model.Username, StringComparison.OrdinalIgnoreCase) AndAlso Convert.ToString(f.stringPassword.Value) = model.Password)
         If funcionario Is Nothing Then
             ViewData("Message") = "Username ou password errados."
             Return View(model)
