@@ -20,10 +20,14 @@ Public Class ConnectionHelper
         password = "<db-password>"
 
         Dim chave As String = "SOFTWARE\BackofficeValdevioVending"
-        If GetRegistryValue(chave, "DataSource") <> "" Then dataSource = GetRegistryValue(chave, "DataSource")
-        If GetRegistryValue(chave, "InitialCatalog") <> "" Then initialCatalog = GetRegistryValue(chave, "InitialCatalog")
-        If GetRegistryValue(chave, "UserId") <> "" Then userId = GetRegistryValue(chave, "UserId")
-        If GetRegistryValue(chave, "Password") <> "" Then password = GetRegistryValue(chave, "Password")
+        Dim valor As String = GetRegistryValue(chave, "DataSource")
+        If valor <> "" Then dataSource = valor
+        valor = GetRegistryValue(chave, "InitialCatalog")
+        If valor <> "" Then initialCatalog = valor
+        valor = GetRegistryValue(chave, "UserId")
+        If valor <> "" Then userId = valor
+        valor = GetRegistryValue(chave, "Password")
+        If valor <> "" Then password = valor
 
         'get connection string
         connStr = String.Format("Data Source={0};Initial Catalog={1};User ID={2};Password={3};", dataSource, initialCatalog, userId, password)

@@ -6,7 +6,7 @@
     Dim prefixo As String = tipo.GetField("prefixo").GetValue(Nothing)
     Dim adicionar = ViewContext.RouteData.Values("action").ToString() = "Add"
     Dim accao = If(adicionar, "AdicionarRegisto", "Update")
-    Dim comImagem = ViewContext.Controller.GetType().GetMethod(accao).GetParameters().Any(Function(p) p.Name = "imageFile") AndAlso adicionar
+    Dim comImagem = adicionar AndAlso ViewContext.Controller.GetType().GetMethod(accao).GetParameters().Any(Function(p) p.Name = "imageFile")
     ViewBag.Title = If(adicionar, "Adicionar", "Editar") & " - " & tipo.GetField("nomeShow").GetValue(Nothing)
 End Code
 <h2>@ViewBag.Title</h2>
