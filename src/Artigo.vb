@@ -22,7 +22,7 @@ Public Class Artigo
         stringNome.IsEditavel = True
         stringNome.ShowName = "Nome"
         stringNome.Value = ""
-        intId.IsAdicionar = True
+        stringNome.IsAdicionar = True
 
         stringDescricao = New Detalhes
         stringDescricao.VisivelTabelaBackoffice = True

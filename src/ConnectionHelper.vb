@@ -16,8 +16,8 @@ Public Class ConnectionHelper
 
         dataSource = "sqlserver.example\SQLINSTANCE"
         initialCatalog = "BackofficeDb"
-        userId = "<db-user>"
-        password = "<db-password>"
+        userId = ""
+        password = ""
 
         Dim chave As String = "SOFTWARE\BackofficeValdevioVending"
         Dim valor As String = GetRegistryValue(chave, "DataSource")

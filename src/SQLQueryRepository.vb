@@ -26,10 +26,8 @@ Public Class SQLQueryRepository
 
     Private Shared Sub CompressImage(ByVal image As Image, ByVal outputPath As String, ByVal maxFileSizeKB As Integer)
         Dim qualityParam As New EncoderParameter(Imaging.Encoder.Quality, 80L)
-        Dim compressionParam As New EncoderParameter(Imaging.Encoder.Compression, CLng(EncoderValue.CompressionLZW))
-        Dim encoderParams As New EncoderParameters(2)
+        Dim encoderParams As New EncoderParameters(1)
         encoderParams.Param(0) = qualityParam
-        encoderParams.Param(1) = compressionParam
 
         Using stream As New MemoryStream()
             Dim jpgEncoder As ImageCodecInfo = GetEncoderInfo(ImageFormat.Jpeg)
@@ -55,6 +53,7 @@ Public Class SQLQueryRepository
                 If currentImage IsNot image Then currentImage.Dispose()
                 currentImage = resizedImage
             Loop
+            If currentImage IsNot image Then currentImage.Dispose()
 
             Using fileStream As New FileStream(outputPath, FileMode.Create)
                 stream.WriteTo(fileStream)
@@ -140,6 +139,7 @@ Public Class SQLQueryRepository
                 Return New List(Of Object) From {New Object() {"Sem Empresa Atribuida"}}.ToArray()
 
             End If
+            Throw
         End Try
     End Function
 

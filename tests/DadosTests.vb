@@ -45,6 +45,13 @@ Public Class DadosTests
     End Sub
 
     <Fact>
+    Public Sub CredenciaisSoDoRegisto()
+        Dim ligacao As New SqlConnectionStringBuilder(ConnectionHelper.GetConnectionString())
+        Assert.Equal("", ligacao.UserID)
+        Assert.Equal("", ligacao.Password)
+    End Sub
+
+    <Fact>
     Public Sub UsernameExiste()
         Assert.True(SQLQueryRepository.IsUsernameExists("admin"))
         Assert.True(SQLQueryRepository.IsUsernameExists("ADMIN"))
@@ -55,5 +62,6 @@ Public Class DadosTests
     Public Sub InstrucaoErradaDaSqlException()
         Assert.Throws(Of SqlException)(Sub() SQLQueryRepository.getCustomDataFromSQL("SELECT * FROM tbl_NaoExiste"))
         Assert.Equal("Sem Empresa Atribuida", SQLQueryRepository.getAllDataFromTable("tbl_Empresas", "WHERE colunaErrada = 1")(0)(0))
+        Assert.Throws(Of SqlException)(Function() SQLQueryRepository.getAllDataFromTable("tbl_NaoExiste", ""))
     End Sub
 End Class

@@ -78,6 +78,7 @@ Public Class FuncionariosTests
         BaseDadosFixture.Pedido(controlador)
         Dim pagina = CType(controlador.ArtigosUser(2), ViewResult).Model
         Assert.Equal(3, pagina.Item1.Count)
+        Assert.False(pagina.Item1(0).intId.IsAdicionar)
 
         Dim linhas As Object() = controlador.AdicionarArtigosUser(1, 2, 4, 1, 6, 3, 1, 0, 1).Data.UpdatedData
         Dim linha As Object() = linhas(0)

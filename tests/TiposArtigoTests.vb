@@ -57,6 +57,11 @@ Public Class TiposArtigoTests
         controlador.Update(New FormCollection From {{"TiposArtigo.intId", id.ToString()}, {"TiposArtigo.stringNome", "Capacetes de obra"}}, Nothing)
         Assert.Equal("Capacetes de obra", GenericRepository.GetModelsFromTable(Of TiposArtigo)("tbl_TiposArtigo", "WHERE intId = " & id).Single().stringNome.Value)
         Assert.Equal("Error", CType(controlador.Update(New FormCollection From {{"TiposArtigo.stringNome", "x"}}, Nothing), ViewResult).ViewName)
+        BaseDadosFixture.Pedido(controlador)
+        controlador.RouteData.Values("length") = "3"
+        controlador.RouteData.Values("id") = id.ToString()
+        Assert.False(New ControllerActionInvoker().InvokeAction(controlador.ControllerContext, "Delete"))
+        Assert.Contains(CType(CType(controlador.Index(), ViewResult).Model, List(Of TiposArtigo)), Function(t) t.intId.Value = id)
         controlador.Delete(3, id)
         Assert.DoesNotContain(CType(CType(controlador.Index(), ViewResult).Model, List(Of TiposArtigo)), Function(t) t.intId.Value = id)
     End Sub

@@ -35,6 +35,7 @@ Public Class FuncionariosController
         Dim Funcionario As New Funcionario
         Return View(Funcionario)
     End Function
+    <HttpPost, ValidateAntiForgeryToken>
     Function Delete(id As Integer) As ActionResult
         '*********controi objecto
         Dim Funcionario As New Funcionario
@@ -207,6 +208,7 @@ FROM  dbo.tbl_Artigos INNER JOIN
 
     End Function
 
+    <HttpPost, ValidateAntiForgeryToken>
     Function DeleteArtigosUser(id As Integer, idUser As Integer) As JsonResult
         Try
             SQLQueryRepository.deleteRow("tbl_ArtigosPorGrupo", "intId", id)

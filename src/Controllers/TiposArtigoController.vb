@@ -32,6 +32,7 @@ Public Class TiposArtigoController
         Return View(model)
     End Function
 
+    <HttpPost, ValidateAntiForgeryToken>
     Function Delete(length As Integer, id As Integer) As ActionResult
 
         Dim model = New TiposArtigo()

@@ -5,6 +5,7 @@
 End Code
 <h2>Artigos do departamento</h2>
 <form id="artigo">
+    @Html.AntiForgeryToken()
     <input type="hidden" name="idUser" value="@grupo" />
     <input type="hidden" name="idLinha" value="0" />
     <p>
@@ -53,7 +54,7 @@ End Code
         formulario.isMensal.checked = l[9];
     }
     function remover(i) {
-        enviar('DeleteArtigosUser', { id: linhas[i][0], idUser: '@grupo' });
+        enviar('DeleteArtigosUser', { id: linhas[i][0], idUser: '@grupo', __RequestVerificationToken: formulario.__RequestVerificationToken.value });
     }
     function enviar(accao, valores) {
         var dados = new URLSearchParams(valores || new FormData(formulario));

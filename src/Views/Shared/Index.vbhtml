@@ -25,7 +25,7 @@ End Code
             Next
             <td>
                 @Html.ActionLink("Editar", "Edit", New With {.id = id}) |
-                @Html.ActionLink("Eliminar", "Delete", New With {.length = Model.Count(), .id = id})
+                <form action="@Url.Action("Delete", New With {.length = Model.Count(), .id = id})" method="post" style="display:inline">@Html.AntiForgeryToken()<button type="submit">Eliminar</button></form>
                 @If funcionarios Then
                     @<text>
                     | @Html.ActionLink("Desbloquear", "Unlock", New With {.id = id})
