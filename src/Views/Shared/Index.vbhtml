@@ -5,6 +5,7 @@
     Dim vazio = Activator.CreateInstance(tipo)
     Dim colunas = tipo.GetProperties().Where(Function(p) p.PropertyType.Name = "Detalhes" AndAlso p.GetValue(vazio).VisivelTabelaBackoffice).ToList()
     Dim funcionarios = tipo Is GetType(Funcionario)
+    Dim token = Html.AntiForgeryToken()
     ViewBag.Title = tipo.GetField("nomeShow").GetValue(Nothing)
 End Code
 <h2>@ViewBag.Title</h2>
@@ -25,7 +26,7 @@ End Code
             Next
             <td>
                 @Html.ActionLink("Editar", "Edit", New With {.id = id}) |
-                <form action="@Url.Action("Delete", New With {.length = Model.Count(), .id = id})" method="post" style="display:inline">@Html.AntiForgeryToken()<button type="submit">Eliminar</button></form>
+                <form action="@Url.Action("Delete", New With {.length = Model.Count(), .id = id})" method="post" style="display:inline">@token<button type="submit">Eliminar</button></form>
                 @If funcionarios Then
                     @<text>
                     | @Html.ActionLink("Desbloquear", "Unlock", New With {.id = id})
