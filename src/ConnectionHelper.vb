@@ -2,22 +2,10 @@ Imports Microsoft.Win32
 
 Public Class ConnectionHelper
     Public Shared Function GetConnectionString() As String
-
-        Dim connStr As String = ""
-
-
-
-
-        Dim dataSource As String = ""
-        Dim initialCatalog As String = ""
+        Dim dataSource As String = "sqlserver.example\SQLINSTANCE"
+        Dim initialCatalog As String = "BackofficeDb"
         Dim userId As String = ""
         Dim password As String = ""
-
-
-        dataSource = "sqlserver.example\SQLINSTANCE"
-        initialCatalog = "BackofficeDb"
-        userId = ""
-        password = ""
 
         Dim chave As String = "SOFTWARE\BackofficeValdevioVending"
         Dim valor As String = GetRegistryValue(chave, "DataSource")
@@ -30,10 +18,7 @@ Public Class ConnectionHelper
         If valor <> "" Then password = valor
 
         'get connection string
-        connStr = String.Format("Data Source={0};Initial Catalog={1};User ID={2};Password={3};", dataSource, initialCatalog, userId, password)
-
-        Return connStr
-
+        Return String.Format("Data Source={0};Initial Catalog={1};User ID={2};Password={3};", dataSource, initialCatalog, userId, password)
     End Function
 
 
