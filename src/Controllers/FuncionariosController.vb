@@ -37,25 +37,16 @@ Public Class FuncionariosController
     End Function
     <HttpPost, ValidateAntiForgeryToken>
     Function Delete(id As Integer) As ActionResult
-        '*********controi objecto
-        Dim Funcionario As New Funcionario
-        '*********chama query
         SQLQueryRepository.deleteRow("tbl_Funcionarios", "intId", id)
         Return RedirectToAction("Index")
     End Function
 
     Function Unlock(id As Integer) As ActionResult
-        '*********controi objecto
-        Dim Funcionario As New Funcionario
-        '*********chama query
         SQLQueryRepository.getCustomDataFromSQL("UPDATE tbl_Funcionarios SET bitIsLoggedIn = 0 WHERE intId =" & id)
         Return RedirectToAction("Index")
     End Function
 
     Function ResetPassword(id As Integer, pin As Integer) As ActionResult
-        '*********controi objecto
-        Dim Funcionario As New Funcionario
-        '*********chama query
         SQLQueryRepository.getCustomDataFromSQL("UPDATE tbl_Funcionarios SET bitPasswordReset = 1, intPin = " & pin & " WHERE intId =" & id)
         Return RedirectToAction("Index")
     End Function

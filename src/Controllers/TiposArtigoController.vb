@@ -34,8 +34,6 @@ Public Class TiposArtigoController
 
     <HttpPost, ValidateAntiForgeryToken>
     Function Delete(length As Integer, id As Integer) As ActionResult
-
-        Dim model = New TiposArtigo()
         SQLQueryRepository.deleteRow("tbl_TiposArtigo", "intId", id)
         Return RedirectToAction("Index")
     End Function
