@@ -6,7 +6,7 @@ Namespace Controllers
 Public Class TiposArtigoController
     Inherits Controller
 
-    ' GET: Artigos
+    ' GET: TiposArtigo
     Function Index() As ActionResult
         Dim tabela As String = "tbl_TiposArtigo" 'here you decide what table
         Dim where As String = "WHERE bitEliminado = 0"
@@ -14,7 +14,7 @@ Public Class TiposArtigoController
         Return View(AllRows)
     End Function
 
-    ' GET: Artigos/Edit/5
+    ' GET: TiposArtigo/Edit/5
     Function Edit(id As Integer) As ActionResult
         Dim item As TiposArtigo = GenericRepository.GetModelsFromTable(Of TiposArtigo)("tbl_TiposArtigo", "WHERE intId = " & id).FirstOrDefault
         If item IsNot Nothing Then
@@ -24,9 +24,8 @@ Public Class TiposArtigoController
         End If
     End Function
 
-    ' GET: Artigos/Create
+    ' GET: TiposArtigo/Add
     Function Add() As ActionResult
-        ' You'll typically have a partial view for creating items
         Dim model = New TiposArtigo()
 
         Return View(model)
@@ -38,7 +37,7 @@ Public Class TiposArtigoController
         Return RedirectToAction("Index")
     End Function
 
-    ' POST: Artigos/Update
+    ' POST: TiposArtigo/Update
     <HttpPost>
     Function Update(ByVal formValues As FormCollection, ByVal imageFile As HttpPostedFileBase) As ActionResult
 
@@ -50,10 +49,9 @@ Public Class TiposArtigoController
         End If
     End Function
 
-    ' POST: Artigos/AdicionarRegisto
+    ' POST: TiposArtigo/AdicionarRegisto
     <HttpPost>
     Function AdicionarRegisto(ByVal formValues As FormCollection, ByVal imageFile As HttpPostedFileBase) As ActionResult
-        ' Convert form data to a Dictionary
         ' Convert form data to a Dictionary, but only for fields that belong to TiposArtigo (based on the prefix)
         Dim Values As New Dictionary(Of String, Object)
         For Each key As String In formValues.AllKeys
