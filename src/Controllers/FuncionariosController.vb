@@ -101,16 +101,16 @@ Public Class FuncionariosController
     Function ArtigosUser(id As Integer) As ActionResult
         Dim tableName As String = "tbl_Artigos"
         Dim customQuery As String = "WHERE bitEliminado = 0"
-        Dim maquinaList = GenericRepository.GetModelsFromTable(Of Artigo)(tableName, customQuery)
+        Dim artigoList = GenericRepository.GetModelsFromTable(Of Artigo)(tableName, customQuery)
 
-        Dim question As String = "SELECT dbo.tbl_ArtigosPorGrupo.intId, dbo.tbl_ArtigosPorGrupo.intIdGrupo, dbo.tbl_ArtigosPorGrupo.intIdArtigo, dbo.tbl_Artigos.stringNome, dbo.tbl_ArtigosPorGrupo.intQtd, dbo.tbl_ArtigosPorGrupo.intQtdMaxDia, dbo.tbl_ArtigosPorGrupo.bitEliminado, dbo.tbl_ArtigosPorGrupo.intPeriodoMeses, dbo.tbl_ArtigosPorGrupo.intNumeroInicioMes, dbo.tbl_ArtigosPorGrupo.bitIsMensal
+        Dim query As String = "SELECT dbo.tbl_ArtigosPorGrupo.intId, dbo.tbl_ArtigosPorGrupo.intIdGrupo, dbo.tbl_ArtigosPorGrupo.intIdArtigo, dbo.tbl_Artigos.stringNome, dbo.tbl_ArtigosPorGrupo.intQtd, dbo.tbl_ArtigosPorGrupo.intQtdMaxDia, dbo.tbl_ArtigosPorGrupo.bitEliminado, dbo.tbl_ArtigosPorGrupo.intPeriodoMeses, dbo.tbl_ArtigosPorGrupo.intNumeroInicioMes, dbo.tbl_ArtigosPorGrupo.bitIsMensal
 
 FROM  dbo.tbl_Artigos INNER JOIN
          dbo.tbl_ArtigosPorGrupo ON dbo.tbl_Artigos.intId = dbo.tbl_ArtigosPorGrupo.intIdArtigo WHERE dbo.tbl_ArtigosPorGrupo.bitEliminado=0 and dbo.tbl_ArtigosPorGrupo.intIdGrupo = " & id & " ORDER BY dbo.tbl_ArtigosPorGrupo.intId desc"
 
-        Dim questionResult = SQLQueryRepository.getCustomDataFromSQL(question)
+        Dim queryResult = SQLQueryRepository.getCustomDataFromSQL(query)
 
-        Dim ListaDados = New Tuple(Of List(Of Artigo), Object)(maquinaList, questionResult)
+        Dim ListaDados = New Tuple(Of List(Of Artigo), Object)(artigoList, queryResult)
 
 
         Return View(ListaDados)

@@ -22,16 +22,16 @@ Public Class GenericRepository
             ' Percorre as propriedades do modelo e atribui o valor da coluna correspondente
             For columnIndex As Integer = 0 To properties.Length - 1
 
-                Dim property_Temp As PropertyInfo = properties(columnIndex)
+                Dim modelProperty As PropertyInfo = properties(columnIndex)
 
                 ' Verifica se o índice de coluna é válido
                 If columnIndex < record.Length Then
                     Dim columnValue As Object = record(columnIndex)
 
                     ' Verifica se a propriedade é do tipo "Detalhes" e, se for, atribui corretamente
-                    If property_Temp.PropertyType.FullName.StartsWith("BackofficeValdevioVending.") AndAlso property_Temp.PropertyType.Name = "Detalhes" Then
+                    If modelProperty.PropertyType.FullName.StartsWith("BackofficeValdevioVending.") AndAlso modelProperty.PropertyType.Name = "Detalhes" Then
                         ' Obtém a instância de Detalhes e atribui o valor da coluna
-                        Dim detalhesProperty As Object = property_Temp.GetValue(modelInstance)
+                        Dim detalhesProperty As Object = modelProperty.GetValue(modelInstance)
 
                         Dim detalhesType As Type = detalhesProperty.GetType()
                         ' Atribui o valor à propriedade "Value" de Detalhes
@@ -69,7 +69,7 @@ Public Class GenericRepository
                         End If
                     Else
                         ' Para outros tipos de propriedades, atribui o valor diretamente
-                        property_Temp.SetValue(modelInstance, columnValue)
+                        modelProperty.SetValue(modelInstance, columnValue)
                     End If
                 End If
             Next
@@ -85,19 +85,19 @@ Public Class GenericRepository
     Public Shared Function UpdateRow(Of TModel)(formValues As FormCollection, tableName As String) As Boolean
         ' Acessar o formValues e obter nome e valor de cada campo do formulário
 
-        Dim tableNameTemp As String = tableName.Substring(tableName.LastIndexOf("_") + 1)
-        Dim key As String = String.Format("{0}.intId", tableNameTemp)
+        Dim tablePrefix As String = tableName.Substring(tableName.LastIndexOf("_") + 1)
+        Dim key As String = String.Format("{0}.intId", tablePrefix)
 
         If formValues.AllKeys.Contains(key) Then
             Dim id As Integer = Integer.Parse(formValues(key))
 
             Dim dictionary As New Dictionary(Of String, Object)()
-            For Each key2 As String In formValues.AllKeys
-                Dim prefix As String = $"{tableNameTemp}." ' Aqui podemos usar o tableName aqui por isso é uma string generica. Podemos usar o tableNameTemp se quiseremos que seja mais especifico
-                If key2.StartsWith(prefix) Then
-                    Dim temp = key2.Substring(prefix.Length)
-                    Dim value As String = formValues(key2)
-                    dictionary(temp) = value
+            For Each formKey As String In formValues.AllKeys
+                Dim prefix As String = $"{tablePrefix}." ' Aqui podemos usar o tableName aqui por isso é uma string generica. Podemos usar o tablePrefix se quiseremos que seja mais especifico
+                If formKey.StartsWith(prefix) Then
+                    Dim columnName = formKey.Substring(prefix.Length)
+                    Dim value As String = formValues(formKey)
+                    dictionary(columnName) = value
                 End If
             Next
 
@@ -117,14 +117,14 @@ Public Class GenericRepository
 
         Dim dictionary As New Dictionary(Of String, Object)()
 
-        Dim tableNameTemp As String = tableName.Substring(tableName.LastIndexOf("_") + 1)
+        Dim tablePrefix As String = tableName.Substring(tableName.LastIndexOf("_") + 1)
 
-        For Each key2 As String In formValues.AllKeys
-            Dim prefix As String = $"{tableNameTemp}." ' Aqui podemos usar o tableName aqui por isso é uma string generica. Podemos usar o tableNameTemp se quiseremos que seja mais especifico
-            If key2.StartsWith(prefix) Then
-                Dim temp = key2.Substring(prefix.Length)
-                Dim value As String = formValues(key2)
-                dictionary(temp) = value
+        For Each formKey As String In formValues.AllKeys
+            Dim prefix As String = $"{tablePrefix}." ' Aqui podemos usar o tableName aqui por isso é uma string generica. Podemos usar o tablePrefix se quiseremos que seja mais especifico
+            If formKey.StartsWith(prefix) Then
+                Dim columnName = formKey.Substring(prefix.Length)
+                Dim value As String = formValues(formKey)
+                dictionary(columnName) = value
             End If
         Next
 
