@@ -83,12 +83,11 @@ Public Class SQLQueryRepository
 
     Public Shared Function getCustomDataFromSQL(ByVal queryText As String) As Object()
         Dim connectionString As String = ConnectionHelper.GetConnectionString()
-        Dim rawQuery As String = queryText
         Dim dataList As New List(Of Object)
 
         ' Create a SqlConnection and SqlCommand
         Using connection As New SqlConnection(connectionString)
-            Using command As New SqlCommand(rawQuery, connection)
+            Using command As New SqlCommand(queryText, connection)
                 connection.Open()
                 Using reader As SqlDataReader = command.ExecuteReader()
                     While reader.Read()
@@ -200,7 +199,7 @@ Public Class SQLQueryRepository
                 End If
 
                 If TypeOf newValue Is T AndAlso GetType(T).GetProperty("Value") IsNot Nothing Then
-                    Dim actualValue As Object = CType(newValue, T).GetType().GetProperty("Value").GetValue(newValue)
+                    Dim actualValue As Object = newValue.GetType().GetProperty("Value").GetValue(newValue)
                     columnValuesList.Add(New SqlParameter(String.Format("@{0}", columnName), actualValue))
                 Else
                     columnValuesList.Add(New SqlParameter(String.Format("@{0}", columnName), newValue))
@@ -293,15 +292,10 @@ Public Class SQLQueryRepository
 
     Public Shared Sub addRowCustom(ByVal query As String)
         Dim connectionString As String = ConnectionHelper.GetConnectionString()
-        Dim rawQueryBuilder As New StringBuilder()
-        Dim parameterNames As New List(Of String)()
-        rawQueryBuilder.Append(query)
-
-        Dim rawQuery As String = rawQueryBuilder.ToString()
 
         ' Create a SqlConnection and SqlCommand
         Using connection As New SqlConnection(connectionString)
-            Using command As New SqlCommand(rawQuery, connection)
+            Using command As New SqlCommand(query, connection)
                 connection.Open()
                 command.ExecuteNonQuery()
             End Using
@@ -311,7 +305,6 @@ Public Class SQLQueryRepository
     Public Shared Function addRowCustomAndReturnID(ByVal query As String) As Integer
         Dim connectionString As String = ConnectionHelper.GetConnectionString()
         Dim rawQueryBuilder As New StringBuilder()
-        Dim parameterNames As New List(Of String)()
         rawQueryBuilder.Append(query)
         rawQueryBuilder.AppendLine("; SELECT SCOPE_IDENTITY();") ' SQL to get the inserted row's ID
 
